@@ -3,7 +3,7 @@ Public Class Form1
     ''' Upper bound 20 gives 21 slots, indexes 0 to 20.
     ''' </summary>
     Dim clientArray(20) As Clients
-    Public Sub Main()
+    Public Sub Main() Handles MyBase.Load
         Initialize(clientArray)
         ' Initialize must run first, because it opens the socket the listener thread reads.
         StartServer(AddressOf ParseData)
