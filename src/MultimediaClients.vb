@@ -54,6 +54,7 @@ Module MultimediaClients
         CallBack = SetCallback
         Dim UDPThread As Thread
         UDPThread = New Thread(AddressOf WaitForPackets)
+        UDPThread.IsBackground = True
         UDPThread.Start()
     End Sub
 
