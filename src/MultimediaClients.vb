@@ -19,7 +19,7 @@ Module MultimediaClients
     Private UDPclient As UdpClient
     Private receivePoint As IPEndPoint
     Private parsingThreads(100) As Thread
-    Private currentParsingThreadNumber As Integer = currentParsingThreadNumber
+    Private currentParsingThreadNumber As Integer
 
     Public Function CheckClient(ByRef ClientsList() As Clients, ByVal CID As Byte) As Boolean
         If UBound(ClientsList) = 0 Then
