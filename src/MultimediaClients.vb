@@ -38,7 +38,7 @@ Module MultimediaClients
     Public Sub Initialize(ByRef ClientsList() As Clients)
         ' Binds port 5000 and throws if another socket already holds it.
         UDPclient = New UdpClient(5000)
-        receivePoint = New IPEndPoint(New IPAddress(0), 0)
+        receivePoint = New IPEndPoint(IPAddress.Any, 0)
 
         For i As Integer = 0 To ClientsList.Length - 1
             ClientsList(i) = New Clients
